@@ -257,7 +257,7 @@ Public Class cFTP
                 ts = GetResponse()
                 msoList = GetInfo(intNewDataPort)
                 strList = System.Text.Encoding.ASCII.GetString(msoList.ToArray, 0, msoList.Length)
-                ts = GetResponse()
+                GetResponse()
                 If Not ts.Substring(0, 4) = "150 " Then
                     RaiseEvent ErrorOccured(EC.ServerDeniedDirList, "Server denied DirListCommand!")
                 End If

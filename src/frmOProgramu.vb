@@ -1,0 +1,7 @@
+Public Class frmOProgramu
+
+    Private Sub frmOProgramu_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        lblTitle.Text = My.Application.Info.Title
+        lblVersion.Text = "Version " + My.Application.Info.Version.ToString()
+    End Sub
+End Class
