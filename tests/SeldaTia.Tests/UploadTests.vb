@@ -32,6 +32,7 @@ Public Class UploadTests
 
     <Theory>
     <InlineData(False)>
+    <InlineData(True)>
     Public Sub TickUploadsTheStampedPicture(ByVal textAtBottom As Boolean)
         Dim name As String = Guid.NewGuid().ToString("N") + ".jpg"
         Dim window As frmStart = ReadyToUpload(name)
