@@ -6,12 +6,11 @@ Imports System.IO
 ''' Shared set-up: the camera stand-in sees a picture file that the test makes.
 ''' </summary>
 Module TestCamera
-    Function ShowCamera(ByVal picture As Bitmap) As String
+    Sub ShowCamera(ByVal picture As Bitmap)
         Dim file As String = Path.Combine(Path.GetTempPath(), "seldatia-test-camera.png")
         picture.Save(file, System.Drawing.Imaging.ImageFormat.Png)
         Environment.SetEnvironmentVariable("SELDATIA_CAMERA", file)
-        Return file
-    End Function
+    End Sub
 End Module
 
 Public Class CameraTests

@@ -7,7 +7,7 @@ Imports System.Net
 Public Class UploadTests
     Inherits WindowTestBase
 
-    Friend Shared Function Download(ByVal name As String) As Byte()
+    Private Shared Function Download(ByVal name As String) As Byte()
         Using client As New WebClient
             client.Credentials = New NetworkCredential("seldatia", "seldatia")
             Return client.DownloadData("ftp://127.0.0.1/" + name)
