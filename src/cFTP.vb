@@ -109,7 +109,7 @@ Public Class cFTP
     End Sub
 
     Protected Sub Dispose()
-        If Not mConnected Then
+        If mConnected Then
             Close()
         End If
 
@@ -151,10 +151,10 @@ Public Class cFTP
                 mBytes = System.Text.Encoding.ASCII.GetBytes("QUIT" + vbCrLf)
                 mNetStream.Write(mBytes, 0, mBytes.Length)
                 GetResponse()
-                mTCPClient.Close()
             Catch e As Exception
                 RaiseEvent ErrorOccured(EC.ConnectionClosingFailed, e.ToString)
             Finally
+                mTCPClient.Close()
                 mConnected = False
             End Try
         End If
@@ -206,9 +206,11 @@ Public Class cFTP
             mNetStream.Write(mBytes, 0, mBytes.Length)
             Reply = GetResponse()
             ' Only a "331 " reply is accepted after USER. A server that answers USER with 230 is
-            ' reported as a rejected user.
+            ' reported as a rejected user. A rejected login closes the connection, so the command
+            ' and transfer methods send nothing more.
             If Not Reply.Substring(0, 4) = "331 " Then
                 RaiseEvent ErrorOccured(EC.ServerRejectedUser, "Server rejected user " + strID + "!")
+                Close()
                 Exit Sub
             End If
 
@@ -219,6 +221,7 @@ Public Class cFTP
             Reply = GetResponse()
             If Not Reply.Substring(0, 4) = "230 " Then
                 RaiseEvent ErrorOccured(EC.ServerRejectedPass, "Incorrect password! Server rejected password...")
+                Close()
                 Exit Sub
             End If
             ' Any extra lines after 230 are drained here so they are not taken as the reply to the
@@ -350,8 +353,8 @@ Public Class cFTP
                     End While
                 Else
                     ' With a known length, reading goes on until at least that many bytes have
-                    ' arrived.
-                    While intTemp < BytesWillRec
+                    ' arrived, or until the server closes the data connection.
+                    While intTemp < BytesWillRec And intBytesRec > 0
                         ReDim mBytes(mTCPData.ReceiveBufferSize)
                         intBytesRec = mDataStream.Read(mBytes, 0, mTCPData.ReceiveBufferSize)
                         msdin.Write(mBytes, 0, intBytesRec)
@@ -361,9 +364,10 @@ Public Class cFTP
                 End If
 
                 OtherPortGet = msdin
-                mTCPData.Close()
             Catch e As Exception
                 RaiseEvent ErrorOccured(EC.DownloadFailed, e.ToString)
+            Finally
+                mTCPData.Close()
             End Try
         Else
             RaiseEvent ErrorOccured(EC.InvalidFileLength, "Invalid file length!")
@@ -475,9 +479,12 @@ Public Class cFTP
 
                 'Write into disk
                 bBytes = MsdT.ToArray
-                fsIn = System.IO.File.OpenWrite(strDest)
-                fsIn.Write(bBytes, 0, bBytes.Length)
-                fsIn.Close()
+                fsIn = System.IO.File.Create(strDest)
+                Try
+                    fsIn.Write(bBytes, 0, bBytes.Length)
+                Finally
+                    fsIn.Close()
+                End Try
 
                 FtpGetFile = MsdT
                 Reply = GetResponse()
@@ -492,7 +499,7 @@ Public Class cFTP
 
     Public Function FtpPutFile(ByVal strFile As String, ByVal strDest As String, ByVal intSize As Long) As MemoryStream
         Dim strReply As String, intPort As Integer
-        Dim intPos0 As Int16, intPos1 As Int16
+        Dim intPos0 As Integer, intPos1 As Integer
         Dim MsdO As New MemoryStream
 
         If mConnected Then
@@ -575,7 +582,7 @@ Public Class cFTP
                         Application.DoEvents()
                     End While
                 Else
-                    While intTemp < BytesWillRec
+                    While intTemp < BytesWillRec And intBytesRec > 0
                         ReDim mBytes(mTCPData.ReceiveBufferSize)
                         intBytesRec = mDataStream.Read(mBytes, 0, mTCPData.ReceiveBufferSize)
                         msdin.Write(mBytes, 0, intBytesRec)
@@ -584,9 +591,10 @@ Public Class cFTP
                 End If
 
                 GetInfo = msdin
-                mTCPData.Close()
             Catch e As Exception
                 RaiseEvent ErrorOccured(EC.DownloadFailed, e.ToString)
+            Finally
+                mTCPData.Close()
             End Try
         Else
             RaiseEvent ErrorOccured(EC.InvalidFileLength, "Invalid file length!")

@@ -208,6 +208,11 @@ Public Class iCam
     ''' </summary>
     Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" _
              (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Short, ByVal lParam As String) As Integer
+    ''' <summary>
+    ''' For messages whose lParam is an address: a structure to fill in, or a callback.
+    ''' </summary>
+    Private Declare Function SendMessageAddress Lib "user32" Alias "SendMessageA" _
+             (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Short, ByVal lParam As IntPtr) As Integer
     Private Declare Function capCreateCaptureWindowA Lib "avicap32.dll" _
             (ByVal lpszWindowName As String, ByVal dwStyle As Integer, _
              ByVal x As Integer, ByVal y As Integer, ByVal nWidth As Integer, _
@@ -228,11 +233,11 @@ Public Class iCam
     ''' nonzero SendMessage result.
     ''' </summary>
     Public Function capDriverGetCaps(ByVal lwnd As Long, ByVal s As Long, ByVal wSize As Integer) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_DRIVER_GET_CAPS, wSize, s)
+        Return SendMessageAddress(hHwnd, WM_CAP_DRIVER_GET_CAPS, wSize, New IntPtr(s))
     End Function
 
     Public Function capGetStatus(ByVal lwnd As Long, ByVal s As Long, ByVal wSize As Integer) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_GET_STATUS, wSize, s)
+        Return SendMessageAddress(hHwnd, WM_CAP_GET_STATUS, wSize, New IntPtr(s))
     End Function
 
     Public Function capDlgVideoFormat(ByVal lwnd As Long) As Boolean
@@ -256,31 +261,31 @@ Public Class iCam
     End Function
 
     Public Function capSetCallbackOnError(ByVal lwnd As Long, ByVal lpProc As Long) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_SET_CALLBACK_ERROR, 0, lpProc)
+        Return SendMessageAddress(hHwnd, WM_CAP_SET_CALLBACK_ERROR, 0, New IntPtr(lpProc))
     End Function
 
     Public Function capSetCallbackOnStatus(ByVal lwnd As Long, ByVal lpProc As Long) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_SET_CALLBACK_STATUS, 0, lpProc)
+        Return SendMessageAddress(hHwnd, WM_CAP_SET_CALLBACK_STATUS, 0, New IntPtr(lpProc))
     End Function
 
     Public Function capSetCallbackOnYield(ByVal lwnd As Long, ByVal lpProc As Long) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_SET_CALLBACK_YIELD, 0, lpProc)
+        Return SendMessageAddress(hHwnd, WM_CAP_SET_CALLBACK_YIELD, 0, New IntPtr(lpProc))
     End Function
 
     Public Function capSetCallbackOnFrame(ByVal lwnd As Long, ByVal lpProc As Long) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_SET_CALLBACK_FRAME, 0, lpProc)
+        Return SendMessageAddress(hHwnd, WM_CAP_SET_CALLBACK_FRAME, 0, New IntPtr(lpProc))
     End Function
 
     Public Function capSetCallbackOnVideoStream(ByVal lwnd As Long, ByVal lpProc As Long) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_SET_CALLBACK_VIDEOSTREAM, 0, lpProc)
+        Return SendMessageAddress(hHwnd, WM_CAP_SET_CALLBACK_VIDEOSTREAM, 0, New IntPtr(lpProc))
     End Function
 
     Public Function capSetCallbackOnWaveStream(ByVal lwnd As Long, ByVal lpProc As Long) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_SET_CALLBACK_WAVESTREAM, 0, lpProc)
+        Return SendMessageAddress(hHwnd, WM_CAP_SET_CALLBACK_WAVESTREAM, 0, New IntPtr(lpProc))
     End Function
 
     Public Function capSetCallbackOnCapControl(ByVal lwnd As Long, ByVal lpProc As Long) As Boolean
-        Return SendMessage(hHwnd, WM_CAP_SET_CALLBACK_CAPCONTROL, 0, lpProc)
+        Return SendMessageAddress(hHwnd, WM_CAP_SET_CALLBACK_CAPCONTROL, 0, New IntPtr(lpProc))
     End Function
 
     ' Current state of the capture window

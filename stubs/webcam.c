@@ -1,8 +1,9 @@
 /* Stand-in for the webcam and its Windows driver: the three calls that iCam.vb declares from
  * avicap32.dll (capGetDriverDescriptionA, capCreateCaptureWindowA) and user32 (SendMessageA).
- * The build compiles it as libavicap32.so and libuser32.so beside SeldaTia.exe. The camera
- * "sees" the picture file named by SELDATIA_CAMERA; a captured frame goes to the stand-in
- * clipboard, the file that stubs/Clipboard.vb reads. */
+ * The build compiles it as libavicap32.so and libuser32.so beside SeldaTia.exe. SELDATIA_CAMERA
+ * names the picture files, separated by ':', that the cameras "see", one camera for each file;
+ * unset, no camera is attached. A captured frame goes to the stand-in clipboard, the file that
+ * stubs/Clipboard.vb reads. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -16,11 +17,27 @@
 #define WM_CAP_GET_FRAME (WM_USER + 60)
 
 static int connected = 0;
+static short camera = 0;
 
-static FILE *open_camera(void)
+/* Puts the name of the picture that camera device sees into path; 0 when there is no such camera. */
+static int camera_picture(short device, char *path, size_t size)
 {
-    const char *picture = getenv("SELDATIA_CAMERA");
-    return picture ? fopen(picture, "rb") : NULL;
+    const char *list = getenv("SELDATIA_CAMERA"), *end;
+
+    for (; list && device > 0; device--) {
+        list = strchr(list, ':');
+        if (list) list++;
+    }
+    if (!list || !*list || *list == ':') return 0;
+    end = strchr(list, ':');
+    snprintf(path, size, "%.*s", (int)(end ? end - list : (long)strlen(list)), list);
+    return 1;
+}
+
+static FILE *open_camera(short device)
+{
+    char path[4096];
+    return camera_picture(device, path, sizeof path) ? fopen(path, "rb") : NULL;
 }
 
 /* Copies the camera's picture to the stand-in clipboard file in the temp folder. */
@@ -28,7 +45,7 @@ static int copy_frame(void)
 {
     char path[4096];
     const char *tmp = getenv("TMPDIR");
-    FILE *in = open_camera(), *out;
+    FILE *in = open_camera(camera), *out;
     char buf[65536];
     size_t n;
 
@@ -50,11 +67,13 @@ static void fill(char *buffer, int size, const char *text)
     memcpy(buffer, text, n < (size_t)size ? n : (size_t)size);
 }
 
-/* Device 0 is the one camera; every other index has none. */
 int capGetDriverDescriptionA(short device, char *name, int nameSize, char *version, int versionSize)
 {
-    if (device != 0) return 0;
-    fill(name, nameSize, "Stand-in camera");
+    char text[64];
+
+    if (!camera_picture(device, text, sizeof text)) return 0;
+    snprintf(text, sizeof text, "Stand-in camera %d", device + 1);
+    fill(name, nameSize, text);
     fill(version, versionSize, "1.0");
     return 1;
 }
@@ -67,13 +86,14 @@ int capCreateCaptureWindowA(const char *title, int style, int x, int y, int widt
 
 int SendMessageA(int hwnd, int msg, short wParam, const char *lParam)
 {
-    FILE *camera;
+    FILE *picture;
 
     switch (msg) {
     case WM_CAP_DRIVER_CONNECT:
-        camera = open_camera();
-        connected = camera != NULL;
-        if (camera) fclose(camera);
+        camera = wParam;
+        picture = open_camera(camera);
+        connected = picture != NULL;
+        if (picture) fclose(picture);
         return connected;
     case WM_CAP_DRIVER_DISCONNECT:
         connected = 0;

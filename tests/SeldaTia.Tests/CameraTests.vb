@@ -23,7 +23,7 @@ Public Class CameraTests
         ShowCamera(picture)
         Dim cam As New iCam
 
-        Assert.Equal("Stand-in camera", cam.getVideoName(0))
+        Assert.Equal("Stand-in camera 1", cam.getVideoName(0))
         Assert.Null(cam.getVideoName(1))
 
         cam.initCam(0)

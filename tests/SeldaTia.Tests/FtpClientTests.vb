@@ -32,7 +32,12 @@ Public Class FtpClientTests
         Call New Random(7).NextBytes(bytes)
         Dim name As String = Upload(client, bytes)
         Dim local As String = Path.Combine(Path.GetTempPath(), name)
-        client.FtpGetFile(name, local, bytes.Length)
+        File.WriteAllBytes(local, New Byte(60000) {})
+        ' Over a longer file and with a size larger than the upload: the file is replaced, and the
+        ' download ends when the server closes the data channel.
+        Dim download As New Threading.Thread(Sub() client.FtpGetFile(name, local, bytes.Length + 100)) With {.IsBackground = True}
+        download.Start()
+        Assert.True(download.Join(10000))
         client.Close()
         Assert.Equal(bytes, File.ReadAllBytes(local))
         File.Delete(local)
@@ -91,7 +96,7 @@ Public Class FtpClientTests
         client.Close()
 
         Errors.Clear()
-        Connect("wrong").Close()
+        Assert.False(Connect("wrong").Connected)
         Assert.Equal(New Integer() {cFTP.EC.ServerRejectedPass}, Errors)
 
         Assert.False(New cFTP("127.0.0.1", 70000).Connected)

@@ -58,7 +58,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub StartsWithDefaultsTheCameraAndTheStatusLine()
         Dim window As frmStart = OpenWindow()
-        Assert.Equal(New Object() {"Stand-in camera"}, window.cbSource.Items.Cast(Of Object).ToArray())
+        Assert.Equal(New Object() {"Stand-in camera 1"}, window.cbSource.Items.Cast(Of Object).ToArray())
         Assert.Equal("Anonymous", window.txtFtpUser.Text)
         Assert.Equal("100", window.txtIntervalSec.Text)
         Assert.Equal("temp.jpg", window.txtFileName.Text)
@@ -66,6 +66,17 @@ Public Class MainWindowTests
         CallHandler(window, "Timer_show_events_Tick")
         Assert.Equal(GetText("msg3"), window.txtDisplay.Text)
         Assert.Equal(GetText("msg3"), window.NotifyIcon1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ListsEveryCameraAndStartsWithNone()
+        Dim picture As String = Environment.GetEnvironmentVariable("SELDATIA_CAMERA")
+        Environment.SetEnvironmentVariable("SELDATIA_CAMERA", picture + ":" + picture)
+        Assert.Equal(New Object() {"Stand-in camera 1", "Stand-in camera 2"}, OpenWindow().cbSource.Items.Cast(Of Object).ToArray())
+        Environment.SetEnvironmentVariable("SELDATIA_CAMERA", Nothing)
+        Dim window As frmStart = OpenWindow()
+        Assert.Empty(window.cbSource.Items)
+        Assert.Equal("Anonymous", window.txtFtpUser.Text)
     End Sub
 
     <Fact>
@@ -161,6 +172,14 @@ Public Class MainWindowTests
         window.chkPreview.Checked = False
         Assert.False(cam.iRunning)
         Assert.True(window.picOutputImage.Visible)
+
+        Dim settings As New clsCfg
+        settings.LoadDefaultSettings()
+        settings.PreviewVideo = True
+        settings.Save("cfg_wc.xml")
+        Dim again As frmStart = OpenWindow()
+        Assert.True(Camera(again).iRunning)
+        Assert.True(again.picOutputVideo.Visible)
     End Sub
 
     <Fact>

@@ -31,24 +31,41 @@ Public Class UploadTests
     End Sub
 
     <Theory>
-    <InlineData(False)>
-    <InlineData(True)>
-    Public Sub TickUploadsTheStampedPicture(ByVal textAtBottom As Boolean)
+    <InlineData(False, "")>
+    <InlineData(True, "pictures")>
+    Public Sub TickUploadsTheStampedPicture(ByVal textAtBottom As Boolean, ByVal folder As String)
         Dim name As String = Guid.NewGuid().ToString("N") + ".jpg"
         Dim window As frmStart = ReadyToUpload(name)
         window.chkTextDole.Checked = textAtBottom
+        window.txtFTP_Path.Text = folder
+        Dim server As New cFTP("127.0.0.1", 21)
+        server.IdVerify("seldatia", "seldatia")
+        server.FolderOp("/pictures")
+        server.Close()
         Dim tempFiles As String() = Directory.GetFiles(Path.GetTempPath(), "*.tmp")
 
         CallHandler(window, "Timer1_Tick")
 
         Assert.Empty(Directory.GetFiles(Path.GetTempPath(), "*.tmp").Except(tempFiles))
-        Dim picture As New Bitmap(New MemoryStream(Download(name)))
+        Dim picture As New Bitmap(New MemoryStream(Download(If(folder = "", "", folder + "/") + name)))
         Assert.Equal(New Size(320, 240), picture.Size)
         Dim bandRow As Integer = If(textAtBottom, 240 - window.txtShow.Height + 2, window.txtShow.Height - 3)
         Dim pictureRow As Integer = If(textAtBottom, 240 - window.txtShow.Height - 3, window.txtShow.Height + 2)
         AssertNear(Color.Blue, picture.GetPixel(2, bandRow))
         AssertNear(Color.FromArgb(0, 200, 0), picture.GetPixel(2, pictureRow))
         Assert.True(window.Timer1.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub TickThatFailsLeavesTheWindowReady()
+        Dim window As frmStart = ReadyToUpload("unused.jpg")
+        window.chkPreview.Checked = True
+        Environment.SetEnvironmentVariable("SELDATIA_CAMERA", Path.Combine(Folder, "missing.png"))
+        File.Delete(Path.Combine(Path.GetTempPath(), "seldatia-clipboard.img"))
+        Assert.Throws(Of Reflection.TargetInvocationException)(Sub() CallHandler(window, "Timer1_Tick"))
+        Assert.True(window.Enabled)
+        Assert.True(window.Timer1.Enabled)
+        Assert.True(window.Timer_show_events.Enabled)
     End Sub
 
     <Fact>
