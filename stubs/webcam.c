@@ -19,7 +19,8 @@
 static int connected = 0;
 static short camera = 0;
 
-/* Puts the name of the picture that camera device sees into path; 0 when there is no such camera. */
+/* Puts the name of the picture that camera device sees into path (if size is not 0); 0 when there
+ * is no such camera. */
 static int camera_picture(short device, char *path, size_t size)
 {
     const char *list = getenv("SELDATIA_CAMERA"), *end;
@@ -71,7 +72,7 @@ int capGetDriverDescriptionA(short device, char *name, int nameSize, char *versi
 {
     char text[64];
 
-    if (!camera_picture(device, text, sizeof text)) return 0;
+    if (!camera_picture(device, NULL, 0)) return 0;
     snprintf(text, sizeof text, "Stand-in camera %d", device + 1);
     fill(name, nameSize, text);
     fill(version, versionSize, "1.0");
