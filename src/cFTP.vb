@@ -281,7 +281,7 @@ Public Class cFTP
         'Purpose: create a new Data channel and return the  port #
         'Comments: function is for port-granting via PASV
         '------------------------------------------------------------
-        Dim ts As String, intEqualPos As Integer, intClosingPos As Integer, intNewPort As Integer
+        Dim ts As String, intCommaPos As Integer, intClosingPos As Integer, intNewPort As Integer
         If mConnected Then
             'clear bytes
             mBytes = Nothing
@@ -300,19 +300,19 @@ Public Class cFTP
                 End If
                 ts = mFTPResponse
                 'Commas here
-                intEqualPos = ts.LastIndexOf(",")
+                intCommaPos = ts.LastIndexOf(",")
                 intClosingPos = ts.LastIndexOf(")")
-                intNewPort = ts.Substring(intEqualPos + 1, (intClosingPos - intEqualPos - 1))
+                intNewPort = ts.Substring(intCommaPos + 1, (intClosingPos - intCommaPos - 1))
                 ' Drops the first character and everything from the last comma on, so the next
                 ' LastIndexOf finds the comma in front of p1.
-                ts = ts.Substring(1, intEqualPos - 1)
-                intClosingPos = intEqualPos
-                intEqualPos = ts.LastIndexOf(",")
+                ts = ts.Substring(1, intCommaPos - 1)
+                intClosingPos = intCommaPos
+                intCommaPos = ts.LastIndexOf(",")
                 ' The port is p1*256+p2 from the reply "(h1,h2,h3,h4,p1,p2)". For example
                 ' "(192,168,0,5,19,137)" gives 19*256+137 = 5001. The length ends in -2 because ts
                 ' was cut to start at index 1, so every position is one less than in the full
                 ' text.
-                intNewPort = CInt(ts.Substring(intEqualPos + 1, (intClosingPos - intEqualPos - 2))) * 256 + intNewPort
+                intNewPort = CInt(ts.Substring(intCommaPos + 1, (intClosingPos - intCommaPos - 2))) * 256 + intNewPort
                 ' Only the port comes from the reply. The data connection always goes to the
                 ' control-channel address, and the four host numbers are ignored.
                 mTCPData = New TcpClient(mServerAddr.ToString, intNewPort)
