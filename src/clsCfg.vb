@@ -166,7 +166,6 @@ Public Class clsCfg
   Public Sub Load(ByVal ConfigFile As String)
     Dim ds As New DataSet
     Dim fioSubor As FileInfo
-    Dim fconv As New FontConverter
 
     ' An empty or blank name, like a missing file below, falls back to defaults instead of
     ' failing.
