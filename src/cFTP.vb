@@ -405,7 +405,6 @@ Public Class cFTP
     End Function
 
     Private Function OtherPortPut(ByVal intDataPort As Integer, ByVal strFN As String, Optional ByVal BytesWillRec As Long = 0) As MemoryStream
-        Dim intTemp As Long
         Dim msdOut As New MemoryStream, fsO As FileStream
 
         If BytesWillRec >= 0 Then
