@@ -14,7 +14,6 @@
 #define WM_CAP_COPY (WM_USER + 30)
 #define WM_CAP_DLG_VIDEOFORMAT (WM_USER + 41)
 #define WM_CAP_DLG_VIDEOSOURCE (WM_USER + 42)
-#define WM_CAP_GET_FRAME (WM_USER + 60)
 
 static int connected = 0;
 static short camera = 0;
@@ -107,7 +106,6 @@ int SendMessageA(int hwnd, int msg, short wParam, const char *lParam)
         printf("Camera dialog: video source\n");
         fflush(stdout);
         return 1;
-    case WM_CAP_GET_FRAME:
     case WM_CAP_COPY:
         return connected && copy_frame();
     default:
