@@ -459,7 +459,7 @@ Public Class cFTP
 
     Public Function FtpGetFile(ByVal strFile As String, ByVal strDest As String, ByVal intSize As Long) As MemoryStream
         Dim Reply As String, bBytes() As Byte, intPort As Integer
-        Dim MsdT As New MemoryStream, fsIn As FileStream
+        Dim MsdT As New MemoryStream
 
         If mConnected Then
             Try
@@ -478,12 +478,7 @@ Public Class cFTP
 
                 'Write into disk
                 bBytes = MsdT.ToArray
-                fsIn = System.IO.File.Create(strDest)
-                Try
-                    fsIn.Write(bBytes, 0, bBytes.Length)
-                Finally
-                    fsIn.Close()
-                End Try
+                System.IO.File.WriteAllBytes(strDest, bBytes)
 
                 FtpGetFile = MsdT
                 Reply = GetResponse()
